@@ -1,6 +1,5 @@
 ''' <summary>
-''' Holds one stored-procedure parameter. Inside clsSQL the name clsParametro resolves to the nested
-''' class, so clsSQL never stores this type.
+''' Holds one stored-procedure parameter; clsSQL keeps its Parametros as these.
 ''' </summary>
 Public Class clsParametro
 

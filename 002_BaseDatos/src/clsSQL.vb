@@ -74,12 +74,12 @@ Public Class clsSQL
         End Set
     End Property
 
-    Private c_Parametro As clsParametro
-    Public Property Parametro() As clsParametro
+    Private c_Parametro As BaseDatos.clsParametro
+    Public Property Parametro() As BaseDatos.clsParametro
         Get
             Return Me.c_Parametro
         End Get
-        Set(ByVal Value As clsParametro)
+        Set(ByVal Value As BaseDatos.clsParametro)
             Me.c_Parametro = Value
         End Set
     End Property
@@ -190,7 +190,7 @@ Public Class clsSQL
         If Me.Parametros Is Nothing Then
             Me.Parametros = New Collection()
         End If
-        Me.Parametro = New clsParametro()
+        Me.Parametro = New BaseDatos.clsParametro()
         Me.Parametro.Nombre = Nombre
         Me.Parametro.Valor = Valor
         Me.Parametro.Tipo = Tipo
@@ -207,7 +207,7 @@ Public Class clsSQL
         If Me.Parametros Is Nothing Then
             Me.Parametros = New Collection()
         End If
-        Me.Parametro = New clsParametro()
+        Me.Parametro = New BaseDatos.clsParametro()
         Me.Parametro.Nombre = Nombre
         Me.Parametro.Valor = Valor
         Me.Parametro.Direccion = Direccion
@@ -222,7 +222,7 @@ Public Class clsSQL
 
         Dim PosicionParametro As Integer = 1
 
-        For Each p As clsParametro In Me.Parametros
+        For Each p As BaseDatos.clsParametro In Me.Parametros
             If p.Nombre = Nombre Then
                 Me.Parametros.Remove(PosicionParametro)
             End If
@@ -237,7 +237,7 @@ Public Class clsSQL
     ''' </summary>
     Public Sub ModificarParametro(ByVal Nombre As String, ByVal NuevoValor As Object, ByVal NuevoTipo As SqlDbType, ByVal NuevaDireccion As ParameterDirection)
 
-        For Each p As clsParametro In Me.Parametros
+        For Each p As BaseDatos.clsParametro In Me.Parametros
             If p.Nombre = Nombre Then
                 p.Valor = NuevoValor
                 p.Tipo = NuevoTipo
@@ -261,7 +261,7 @@ Public Class clsSQL
             Me.Parametros = New Collection()
         End If
 
-        For Each p As clsParametro In Me.Parametros
+        For Each p As BaseDatos.clsParametro In Me.Parametros
             Me.Command.Parameters.AddWithValue(p.Nombre, p.Valor)
             Me.Command.Parameters(p.Nombre).Direction = p.Direccion
         Next
@@ -428,8 +428,7 @@ Public Class clsSQL
 #End Region
 
     ''' <summary>
-    ''' This nested type shadows BaseDatos.clsParametro. The For Each loops cast to it, so any other
-    ''' type placed in Parametros throws.
+    ''' Kept for callers that name it; clsSQL itself holds BaseDatos.clsParametro in Parametros.
     ''' </summary>
     Public Class clsParametro
 

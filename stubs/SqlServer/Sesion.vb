@@ -446,7 +446,7 @@ Public Class Sesion
                 ElseIf Nulo Then
                     w.Write(UShort.MaxValue)
                 Else
-                    Dim Contenido As Byte() = Bytes(Tipo, Valor).Take(Largo).ToArray()
+                    Dim Contenido As Byte() = Bytes(Tipo, Valor)
                     w.Write(CUShort(Contenido.Length))
                     w.Write(Contenido)
                 End If
