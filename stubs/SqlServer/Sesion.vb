@@ -254,6 +254,12 @@ Public Class Sesion
                 If Procedimiento Is Nothing Then
                     Throw New ArgumentException("Could not find stored procedure '" & Nombre & "'.")
                 End If
+                Dim Salidas As Dictionary(Of String, Boolean) = Declarados(Procedimiento(0))
+                For Each p As Parametro In Parametros
+                    If p.Salida AndAlso Salidas.ContainsKey(p.Nombre) AndAlso Not Salidas(p.Nombre) Then
+                        Throw New ArgumentException("The formal parameter """ & p.Nombre & """ was not declared as an OUTPUT parameter, but the actual parameter passed in requested output.")
+                    End If
+                Next
                 Dim Primera As Dictionary(Of String, Object) = Resultados(Preparar(Conexion, Procedimiento, Parametros.ToDictionary(Function(p) p.Nombre, Function(p) p.Valor, StringComparer.OrdinalIgnoreCase)), DONEINPROC)
                 w.Write(CByte(&H79))
                 w.Write(0)
