@@ -37,9 +37,11 @@ Public Class BaseDatosTests
         Sql.InicializarParametros()
         Sql.AgregarParametro("@cliente", "Nadie", SqlDbType.NVarChar, ParameterDirection.Input)
         Sql.AgregarParametro("@sobrante", 1, ParameterDirection.Input)
+        Sql.AgregarParametro("@sobrante", 2, ParameterDirection.Input)
         Sql.AgregarParametro("@cantidad", 0, ParameterDirection.Output)
         Sql.ModificarParametro("@cliente", "Textil Andina S.A.", SqlDbType.NVarChar, ParameterDirection.Input)
         Sql.EliminarParametro("@sobrante")
+        Assert.Equal({"@cliente", "@cantidad"}, Sql.Parametros.Cast(Of clsParametro)().Select(Function(p) p.Nombre))
         Sql.LlamarStoredProcedure("sp_contar_carpetas")
         Assert.Equal(2, Sql.ObtenerValorParametroOutInteger("@cantidad"))
 

@@ -225,8 +225,9 @@ Public Class clsSQL
         For Each p As BaseDatos.clsParametro In Me.Parametros
             If p.Nombre = Nombre Then
                 Me.Parametros.Remove(PosicionParametro)
+            Else
+                PosicionParametro += 1
             End If
-            PosicionParametro += 1
         Next
 
     End Sub
