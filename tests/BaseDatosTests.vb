@@ -29,6 +29,11 @@ Public Class BaseDatosTests
         Assert.Equal("", Filas(0)("identificador_externo"))
         Assert.Equal(5L, Filas(0)("monto"))
         Assert.Equal(0L, Filas(1)("monto"))
+
+        ' A failed query closes the connection, and a NULL that cannot become "" or 0 stays NULL.
+        Assert.Throws(Of SqlException)(Sub() Sql.EjecutarQuery("select * from no_existe"))
+        Sql.EjecutarQuery("select x'01' as datos union all select null")
+        Assert.Equal(DBNull.Value, Sql.DataSet.Tables(0).Rows(1)("datos"))
     End Sub
 
     <Fact>
@@ -45,6 +50,7 @@ Public Class BaseDatosTests
         Sql.LlamarStoredProcedure("sp_contar_carpetas")
         Assert.Equal(2, Sql.ObtenerValorParametroOutInteger("@cantidad"))
 
+        Assert.Throws(Of SqlException)(Sub() Sql.LlamarStoredProcedure("sp_no_existe"))
         Sql.InicializarParametros()
         Sql.Parametros.Add(New clsParametro("@interno", "1002", SqlDbType.NVarChar, ParameterDirection.Input))
         Sql.AgregarParametro("@cliente", "", ParameterDirection.Output)
@@ -62,6 +68,11 @@ Public Class BaseDatosTests
         Sql.LlamarStoredProcedure("sp_contar_carpetas", Nombres, Valores, Tipos)
         Assert.Equal("3", Sql.ObtenerValorParametroOutString("@cantidad"))
         Assert.Equal(3L, Sql.DataSet.Tables(0).Rows(0)("cantidad"))
+
+        ' An "OUT" entry needs no placeholder value, and a failed call leaves the object usable.
+        Assert.Throws(Of SqlException)(Sub() Sql.LlamarStoredProcedure("sp_no_existe", Nombres, Valores, Tipos))
+        Sql.LlamarStoredProcedure("sp_cliente_carpeta", New Collection From {"@interno", "@cliente"}, New Collection From {"1002", ""}, Tipos)
+        Assert.Equal("Metalurgica del Sur", Sql.ObtenerValorParametroOutString("@cliente"))
     End Sub
 
     <Fact>
@@ -98,6 +109,8 @@ Public Class BaseDatosTests
     <InlineData("a_b")>
     <InlineData("x; drop table sta")>
     <InlineData("Delete From sta")>
+    <InlineData("drop  table sta")>
+    <InlineData("truncate table sta")>
     Public Sub Chequear_RechazaCaracteresYSentenciasPeligrosos(ByVal Texto As String)
         Assert.False(New clsSQLSeguro().Chequear(Texto))
     End Sub

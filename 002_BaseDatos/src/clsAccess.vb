@@ -76,17 +76,20 @@ Public Class clsAccess
     Public Sub EjecutarQuery(ByVal Query As String)
 
         Me.AbrirConexion()
-        Me.DataAdapter = New OleDb.OleDbDataAdapter(Query, Me.Connection)
-        Me.DataSet = New System.Data.DataSet()
-        Me.DataAdapter.Fill(Me.DataSet)
-        Call Me.SacarNulosDataSet(Me.DataSet)
-        Me.CerrarConexion()
+        Try
+            Me.DataAdapter = New OleDb.OleDbDataAdapter(Query, Me.Connection)
+            Me.DataSet = New System.Data.DataSet()
+            Me.DataAdapter.Fill(Me.DataSet)
+            Call Me.SacarNulosDataSet(Me.DataSet)
+        Finally
+            Me.CerrarConexion()
+        End Try
 
     End Sub
 
     ''' <summary>
     ''' Only Tables(0) is processed. Other result sets keep their DBNull values. Columns typed
-    ''' System.String get "" and every other type gets 0.
+    ''' System.String get "", numeric and Boolean ones get 0, and dates and the rest keep DBNull.
     ''' </summary>
     Private Sub SacarNulosDataSet(ByRef DataSet1 As System.Data.DataSet)
 
@@ -99,7 +102,7 @@ Public Class clsAccess
                     If IsDBNull(fila(columna)) Then
                         If columna.DataType.ToString = "System.String" Then
                             fila(columna) = ""
-                        Else
+                        ElseIf columna.DataType.IsPrimitive OrElse columna.DataType Is GetType(Decimal) Then
                             fila(columna) = 0
                         End If
                     End If

@@ -118,7 +118,7 @@ Public Class clsSQL
     Public Sub New(ByVal DataSource As String, ByVal NombreBase As String, ByVal Usuario As String, ByVal Contraseña As String)
 
         Me.Connection = New System.Data.SqlClient.SqlConnection()
-        Me.ConnectionString = "Data Source=" & DataSource & ";Initial Catalog=" & NombreBase & ";User ID = " & Usuario & ";Password=" & Contraseña & ";"
+        Me.ConnectionString = New SqlConnectionStringBuilder With {.DataSource = DataSource, .InitialCatalog = NombreBase, .UserID = Usuario, .Password = Contraseña}.ConnectionString
         Me.Connection.ConnectionString = Me.ConnectionString
         Me.Connection = Me.Connection
 
@@ -165,11 +165,14 @@ Public Class clsSQL
     Public Sub EjecutarQuery(ByVal Query As String)
 
         Me.AbrirConexion()
-        Me.DataAdapter = New SqlClient.SqlDataAdapter(Query, Me.Connection)
-        Me.DataSet = New System.Data.DataSet()
-        Me.DataAdapter.Fill(Me.DataSet)
-        Call Me.SacarNulosDataSet(Me.DataSet)
-        Me.CerrarConexion()
+        Try
+            Me.DataAdapter = New SqlClient.SqlDataAdapter(Query, Me.Connection)
+            Me.DataSet = New System.Data.DataSet()
+            Me.DataAdapter.Fill(Me.DataSet)
+            Call Me.SacarNulosDataSet(Me.DataSet)
+        Finally
+            Me.CerrarConexion()
+        End Try
 
     End Sub
 
@@ -255,56 +258,64 @@ Public Class clsSQL
     Public Sub LlamarStoredProcedure(ByVal NombreStoredProcedure As String)
 
         Me.AbrirConexion()
-        Me.Command = New SqlClient.SqlCommand(NombreStoredProcedure, Me.Connection)
-        Me.Command.CommandType = Data.CommandType.StoredProcedure
+        Try
+            Me.Command = New SqlClient.SqlCommand(NombreStoredProcedure, Me.Connection)
+            Me.Command.CommandType = Data.CommandType.StoredProcedure
 
-        If Me.Parametros Is Nothing Then
-            Me.Parametros = New Collection()
-        End If
+            If Me.Parametros Is Nothing Then
+                Me.Parametros = New Collection()
+            End If
 
-        For Each p As BaseDatos.clsParametro In Me.Parametros
-            Me.Command.Parameters.AddWithValue(p.Nombre, p.Valor)
-            Me.Command.Parameters(p.Nombre).Direction = p.Direccion
-        Next
+            For Each p As BaseDatos.clsParametro In Me.Parametros
+                Me.Command.Parameters.AddWithValue(p.Nombre, p.Valor)
+                Me.Command.Parameters(p.Nombre).Direction = p.Direccion
+            Next
 
-        Me.DataAdapter = New SqlClient.SqlDataAdapter(Me.Command)
-        Me.DataSet = New System.Data.DataSet()
-        Me.DataAdapter.Fill(Me.DataSet)
-        Call Me.SacarNulosDataSet(Me.DataSet)
-        Me.CerrarConexion()
+            Me.DataAdapter = New SqlClient.SqlDataAdapter(Me.Command)
+            Me.DataSet = New System.Data.DataSet()
+            Me.DataAdapter.Fill(Me.DataSet)
+            Call Me.SacarNulosDataSet(Me.DataSet)
+        Finally
+            Me.CerrarConexion()
+        End Try
 
     End Sub
 
     ''' <summary>
     ''' The three collections are parallel and read from 1 to NombresParametros.Count. Every
-    ''' parameter is NVarChar. Nothing or "" is sent as DBNull. The direction is Output only for
-    ''' "OUT"; any other entry is Input. Me.Parametros is ignored.
+    ''' parameter is NVarChar. Nothing or "" is sent as DBNull. The direction is Output, with room
+    ''' for a value of any length, only for "OUT"; any other entry is Input. Me.Parametros is
+    ''' ignored.
     ''' </summary>
     Public Sub LlamarStoredProcedure(ByVal NombreStoredProcedure As String, ByVal NombresParametros As Collection, ByVal ValoresParametros As Collection, ByVal TiposParametros As Collection)
 
         Me.AbrirConexion()
-        Me.Command = New SqlClient.SqlCommand(NombreStoredProcedure, Me.Connection)
-        Me.Command.CommandType = Data.CommandType.StoredProcedure
+        Try
+            Me.Command = New SqlClient.SqlCommand(NombreStoredProcedure, Me.Connection)
+            Me.Command.CommandType = Data.CommandType.StoredProcedure
 
-        For i As Integer = 1 To NombresParametros.Count
+            For i As Integer = 1 To NombresParametros.Count
 
-            Me.Command.Parameters.Add(NombresParametros(i), SqlDbType.NVarChar).value = IIf(String.IsNullOrEmpty(CStr(ValoresParametros(i))), DBNull.Value, ValoresParametros(i))
+                Me.Command.Parameters.Add(NombresParametros(i), SqlDbType.NVarChar).value = IIf(String.IsNullOrEmpty(CStr(ValoresParametros(i))), DBNull.Value, ValoresParametros(i))
 
-            If TiposParametros(i) = "IN" Then
-                Me.Command.Parameters.Item(NombresParametros(i)).Direction = ParameterDirection.Input
-            ElseIf TiposParametros(i) = "OUT" Then
-                Me.Command.Parameters.Item(NombresParametros(i)).Direction = ParameterDirection.Output
-            Else
-                Me.Command.Parameters.Item(NombresParametros(i)).Direction = ParameterDirection.Input
-            End If
+                If TiposParametros(i) = "IN" Then
+                    Me.Command.Parameters.Item(NombresParametros(i)).Direction = ParameterDirection.Input
+                ElseIf TiposParametros(i) = "OUT" Then
+                    Me.Command.Parameters.Item(NombresParametros(i)).Direction = ParameterDirection.Output
+                    Me.Command.Parameters.Item(NombresParametros(i)).Size = -1
+                Else
+                    Me.Command.Parameters.Item(NombresParametros(i)).Direction = ParameterDirection.Input
+                End If
 
-        Next
+            Next
 
-        Me.DataAdapter = New SqlClient.SqlDataAdapter(Me.Command)
-        Me.DataSet = New System.Data.DataSet()
-        Me.DataAdapter.Fill(Me.DataSet)
-        Call Me.SacarNulosDataSet(Me.DataSet)
-        Me.CerrarConexion()
+            Me.DataAdapter = New SqlClient.SqlDataAdapter(Me.Command)
+            Me.DataSet = New System.Data.DataSet()
+            Me.DataAdapter.Fill(Me.DataSet)
+            Call Me.SacarNulosDataSet(Me.DataSet)
+        Finally
+            Me.CerrarConexion()
+        End Try
 
     End Sub
 
@@ -412,7 +423,7 @@ Public Class clsSQL
 
                         If columna.DataType.ToString = "System.String" Then
                             fila(columna) = ""
-                        Else
+                        ElseIf columna.DataType.IsPrimitive OrElse columna.DataType Is GetType(Decimal) Then
                             fila(columna) = 0
                         End If
 

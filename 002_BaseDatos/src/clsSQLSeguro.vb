@@ -1,3 +1,5 @@
+Imports System.Text.RegularExpressions
+
 ''' <summary>
 ''' Screens text against a fixed list of characters and phrases. It does not change the text.
 ''' </summary>
@@ -63,16 +65,27 @@ Public Class clsSQLSeguro
     End Function
 
     ''' <summary>
-    ''' UCase makes the match case-insensitive. Each phrase must match exactly, including its single
-    ''' space.
+    ''' UCase makes the match case-insensitive, and any run of whitespace counts as one space.
     ''' </summary>
     Private Function SentenciasPeligrosas(ByVal Parametro As String) As Boolean
 
-        If InStr(UCase(Parametro), "DROP TABLE") Then
+        Dim Texto As String = Regex.Replace(UCase(Parametro) & "", "\s+", " ")
+
+        If InStr(Texto, "DROP TABLE") Then
             Return True
         End If
 
-        If InStr(UCase(Parametro), "DELETE FROM") Then
+        If InStr(Texto, "DELETE FROM") Then
+            Return True
+        End If
+
+        For Each Sentencia As String In {"DROP DATABASE", "DROP PROCEDURE", "DROP VIEW", "TRUNCATE TABLE", "ALTER TABLE", "INSERT INTO", "EXEC ", "EXECUTE ", "SHUTDOWN"}
+            If InStr(Texto, Sentencia) Then
+                Return True
+            End If
+        Next
+
+        If Regex.IsMatch(Texto, "\bUPDATE \S+ SET\b") Then
             Return True
         End If
 
