@@ -85,6 +85,11 @@ Public Class ProgramaTests
         Assert.Equal({"1001", Hoy, "Textil Andina S.A.", "Shanghai Weaving Co.", "OC-4471"}, {Campos("OrdenInterna"), Campos("FechaInicioOperacion"), Campos("Cliente"), Campos("Proveedor"), Campos("OrdenExterna")})
         Dim Enviados As Dictionary(Of String, String) = Informe(CType(Abierta.Controls("ReportViewer1"), ReportViewer))
         Assert.Equal({Hoy, "Textil Andina S.A.", "Shanghai Weaving Co.", "OC-4471"}, {Enviados("FechaInicioOperacion"), Enviados("Cliente"), Enviados("Proveedor"), Enviados("OrdenExterna")})
+        ' The case number is sent as the screen loads, before any box has lost focus.
+        Using Nueva As Form = CType(Activator.CreateInstance(Pantalla), Form)
+            GetType(Form).GetMethod("OnLoad", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Nueva, {EventArgs.Empty})
+            Assert.Equal("1001", Informe(CType(Nueva.Controls("ReportViewer1"), ReportViewer))("OrdenInterna"))
+        End Using
         GeneracionReportesFenrinex.My.MyProject.Forms.frmImportacion = Nothing
         GeneracionReportesFenrinex.My.MyProject.Forms.frmExportacion = Nothing
     End Sub
@@ -149,24 +154,26 @@ Public Class ProgramaTests
     End Sub
 
     <Fact>
-    Public Sub VistaPrevia_EnviaLosCamposNoVaciosALaVentanaDeVistaPrevia()
+    Public Sub VistaPrevia_EnviaLosCamposALaVentanaDeVistaPrevia()
         SinConexion("1001")
         Dim Exportacion As New frmExportacion()
         Dim Previa As Form = Nothing
+        Dim Enviados As Dictionary(Of String, String) = Nothing
         Usar(Exportacion,
              Sub() Exportacion.txtGiro.Text = "Giro 12",
-             Sub() Previa = Modal(Sub() Evento(Exportacion.lblVistaPrevia, "OnClick", EventArgs.Empty)))
-        Dim Enviados As Dictionary(Of String, String) = Informe(CType(Previa, frmVistaPreviaExportacion).ReportViewer1)
-        Assert.Equal({"1001", Hoy, "Giro 12"}, {Enviados("OrdenInterna"), Enviados("FechaInicioOperacion"), Enviados("Giro")})
-        Assert.False(Enviados.ContainsKey("Flete"))
+             Sub() Previa = Modal(Sub() Evento(Exportacion.lblVistaPrevia, "OnClick", EventArgs.Empty)),
+             Sub() Enviados = Informe(CType(Previa, frmVistaPreviaExportacion).ReportViewer1),
+             Sub() Exportacion.txtGiro.Text = "",
+             Sub() Modal(Sub() Evento(Exportacion.pictVistaPrevia, "OnClick", EventArgs.Empty)))
+        Assert.Equal({"1001", Hoy, "Giro 12", ""}, {Enviados("OrdenInterna"), Enviados("FechaInicioOperacion"), Enviados("Giro"), Enviados("Flete")})
+        Assert.Equal("", Informe(CType(Previa, frmVistaPreviaExportacion).ReportViewer1)("Giro"))
 
         Dim Importacion As New frmImportacion()
         Usar(Importacion,
              Sub() Importacion.txtFactura.Text = "B-7",
              Sub() Previa = Modal(Sub() Evento(Importacion.pictVistaPrevia, "OnClick", EventArgs.Empty)))
         Enviados = Informe(CType(Previa, frmVistaPreviaImportacion).ReportViewer1)
-        Assert.Equal({"1001", "B-7"}, {Enviados("OrdenInterna"), Enviados("Factura")})
-        Assert.False(Enviados.ContainsKey("Flete"))
+        Assert.Equal({"1001", "B-7", ""}, {Enviados("OrdenInterna"), Enviados("Factura"), Enviados("Flete")})
     End Sub
 
     <Fact>

@@ -91,8 +91,8 @@ Public Class Sistema
             If ConnectionString IsNot Nothing Then
                 Dim Sql As New clsSQL(ConnectionString)
                 Sql.EjecutarQuery("select CSTAIMPEXP from sta where id = '" & Replace(Subregimen, "'", "''") & "'")
-                ' Only "I" after trimming means import. With no row, Rows(0) throws, the catch
-                ' shows it and EsImportacion keeps its prior value.
+                ' Only "I" after trimming means import. With no row, Rows(0) throws and the catch
+                ' hands the error to Main, which shows it and opens no screen.
                 If Trim(Sql.DataSet.Tables(0).Rows(0)(0)) = "I" Then
                     EsImportacion = True
                 Else
@@ -100,7 +100,7 @@ Public Class Sistema
                 End If
             End If
         Catch ex As Exception
-            MsgBox("Funcion: ChequearSubRegimen() - " & ex.Message)
+            Throw New Exception("Funcion: ChequearSubRegimen() - " & ex.Message, ex)
         End Try
     End Sub
 End Class

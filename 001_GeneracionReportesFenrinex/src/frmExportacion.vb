@@ -27,6 +27,7 @@ Public Class frmExportacion
 
         txtOrdenInterna.Focus()
         txtOrdenInterna.Text = Sistema.getInstancia().NroCarpeta
+        ActualizarCampo(Me.txtOrdenInterna.Tag, txtOrdenInterna.Text)
         Dim buscado As CamposSintia = Sistema.getInstancia().ObtenerCamposSintia()
 
         ' Day/month/year with no zero padding, so 5 March 2014 gives "5/3/2014".
@@ -148,9 +149,11 @@ Public Class frmExportacion
     Private Sub VistaPrevia()
         For Each c As Control In Me.Controls
             If TypeOf c Is TextBox Then
-                ' Blank fields are skipped, so the preview report gets no new value for them.
+                ' Blank fields are sent empty, so the reused preview does not keep an old value.
                 If Trim(c.Text) <> "" Then
                     ActualizarCampoVistaPrevia(c.Tag, c.Text)
+                Else
+                    ActualizarCampoVistaPrevia(c.Tag, "")
                 End If
             End If
         Next

@@ -28,6 +28,7 @@ Public Class frmImportacion
 
             ' intentamos completar los campos desde CAMPOSSINTIA
             txtOrdenInterna.Text = Sistema.getInstancia().NroCarpeta
+            ActualizarCampo(CStr(txtOrdenInterna.Tag), txtOrdenInterna.Text)
             cmp = Sistema.getInstancia().ObtenerCamposSintia()
             ' FECHA INICIO OPERACION SE TOMA COMO LA FECHA DE HOY
             txtFechaInicioOperacion.Text = Now.Day & "/" & Now.Month & "/" & Now.Year
@@ -131,10 +132,12 @@ Public Class frmImportacion
         'y el texto de cada uno de ellos como los valores a mostrar.
         For Each controlHijo As Control In Me.Controls
             If (TypeOf controlHijo Is TextBox) Then
-                ' Blank fields are skipped, so that parameter keeps whatever value the preview
-                ' held before.
+                ' Blank fields are sent empty, so the preview does not keep the value it held
+                ' before.
                 If Trim(controlHijo.Text) <> "" Then
                     ActualizarCampoVistaPrevia(CStr(controlHijo.Tag), controlHijo.Text)
+                Else
+                    ActualizarCampoVistaPrevia(CStr(controlHijo.Tag), "")
                 End If
             End If
         Next
