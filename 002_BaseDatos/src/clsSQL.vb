@@ -100,7 +100,6 @@ Public Class clsSQL
         Me.Connection = New System.Data.SqlClient.SqlConnection()
         Me.ConnectionString = "Data Source=" & DataSource & ";Initial Catalog=" & NombreBase & ";Integrated Security=True"
         Me.Connection.ConnectionString = Me.ConnectionString
-        Me.Connection = Me.Connection
 
         Try
             Me.AbrirConexion()
@@ -120,7 +119,6 @@ Public Class clsSQL
         Me.Connection = New System.Data.SqlClient.SqlConnection()
         Me.ConnectionString = New SqlConnectionStringBuilder With {.DataSource = DataSource, .InitialCatalog = NombreBase, .UserID = Usuario, .Password = Contraseña}.ConnectionString
         Me.Connection.ConnectionString = Me.ConnectionString
-        Me.Connection = Me.Connection
 
         Try
             Me.AbrirConexion()
@@ -136,7 +134,6 @@ Public Class clsSQL
         Me.Connection = New System.Data.SqlClient.SqlConnection()
         Me.ConnectionString = ConnectionString
         Me.Connection.ConnectionString = Me.ConnectionString
-        Me.Connection = Me.Connection
 
         Try
             Me.AbrirConexion()
