@@ -12,8 +12,7 @@ Module Main
             Dim DamNet As New DamNetMain
             Dim DatosInternos As DatosConexionNet = DamNet.getDatosConexion("INTERNOS")
             If DatosInternos IsNot Nothing AndAlso DatosInternos.Tipo = Tipos.SQL Then
-                Dim ConnectionString As String = DatosInternos.ConnectionStringNet
-                sistema.getInstancia.ConnectionString = ConnectionString
+                sistema.getInstancia.ConnectionString = DatosInternos.ConnectionStringNet
                 ' Must follow setting ConnectionString; with none, the check does nothing and
                 ' EsImportacion stays False, opening the export screen.
                 sistema.getInstancia.ChequearSubRegimen()
