@@ -55,8 +55,7 @@ Public Class frmExportacion
         p1.Name = NombreParametro
         p1.Values.Add(Valor)
 
-        Dim parameters() As ReportParameter = {p1}
-        Me.ReportViewer1.LocalReport.SetParameters(parameters)
+        Me.ReportViewer1.LocalReport.SetParameters(New ReportParameter() {p1})
     End Sub
 
     Private Sub ActualizarCampoVistaPrevia(ByVal NombreParametro As String, ByVal Valor As String)
@@ -64,8 +63,7 @@ Public Class frmExportacion
         p1.Name = NombreParametro
         p1.Values.Add(Valor)
 
-        Dim parameters() As ReportParameter = {p1}
-        frmVistaPreviaExportacion.ReportViewer1.LocalReport.SetParameters(parameters)
+        frmVistaPreviaExportacion.ReportViewer1.LocalReport.SetParameters(New ReportParameter() {p1})
 
         'para que se actualice el reporte tengo que hacer esto
         frmVistaPreviaExportacion.ReportViewer1.RefreshReport()
@@ -88,7 +86,7 @@ Public Class frmExportacion
         ' ValorAnterior holds the text from when the box got focus, so the report is only updated
         ' when the text actually changed.
         If ValorAnterior <> mitextbox.Text Then
-            ActualizarCampo(CType(sender, TextBox).Tag, CType(sender, TextBox).Text)
+            ActualizarCampo(mitextbox.Tag, mitextbox.Text)
         End If
 
         panelCampoSeleccionado.Visible = False

@@ -84,7 +84,7 @@ Public Class frmImportacion
         txt.BackColor = Color.White
         ' si el valor cambio entonces actualizamos el formulario
         If ValorAnterior <> txt.Text Then
-            ActualizarCampo(CStr(DirectCast(sender, TextBox).Tag), DirectCast(sender, TextBox).Text)
+            ActualizarCampo(CStr(txt.Tag), txt.Text)
         End If
         panelCampoSeleccionado.Visible = False
         txtCampoSeleccionado.Text = ""
